@@ -9,6 +9,21 @@ Public Enum DataBits
     _8 = 8
 End Enum
 
+Public Enum BaudRate
+    _110 = 110
+    _300 = 300
+    _600 = 600
+    _1200 = 1200
+    _2400 = 2400
+    _4800 = 4800
+    _9600 = 9600
+    _14400 = 14400
+    _19200 = 19200
+    _38400 = 38400
+    _57600 = 57600
+    _115200 = 115200
+End Enum
+
 Public Enum AppendToSend
     None
     Cr
@@ -260,6 +275,57 @@ Public Class SerialPortEx
         Set(ByVal value As System.Text.Encoding)
             Try
                 MyBase.Encoding = value
+            Catch ex As Exception
+                If _ErrMsg.ErrMsg(ex) Then Stop
+            End Try
+        End Set
+    End Property
+    Public Shadows Property DiscardNull() As Boolean
+        Get
+            Try
+                Return MyBase.DiscardNull
+            Catch ex As Exception
+                If _ErrMsg.ErrMsg(ex) Then Stop
+                Return Nothing
+            End Try
+        End Get
+        Set(ByVal value As Boolean)
+            Try
+                MyBase.DiscardNull = value
+            Catch ex As Exception
+                If _ErrMsg.ErrMsg(ex) Then Stop
+            End Try
+        End Set
+    End Property
+    Public Shadows Property ParityReplace() As Byte
+        Get
+            Try
+                Return MyBase.ParityReplace
+            Catch ex As Exception
+                If _ErrMsg.ErrMsg(ex) Then Stop
+                Return Nothing
+            End Try
+        End Get
+        Set(ByVal value As Byte)
+            Try
+                MyBase.ParityReplace = value
+            Catch ex As Exception
+                If _ErrMsg.ErrMsg(ex) Then Stop
+            End Try
+        End Set
+    End Property
+    Public Shadows Property ReceivedBytesThreshold() As Integer
+        Get
+            Try
+                Return MyBase.ReceivedBytesThreshold
+            Catch ex As Exception
+                If _ErrMsg.ErrMsg(ex) Then Stop
+                Return Nothing
+            End Try
+        End Get
+        Set(ByVal value As Integer)
+            Try
+                MyBase.ReceivedBytesThreshold = value
             Catch ex As Exception
                 If _ErrMsg.ErrMsg(ex) Then Stop
             End Try
