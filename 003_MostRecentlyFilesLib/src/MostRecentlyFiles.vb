@@ -65,13 +65,20 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
       If Index >= _EntriesFiles.Count Then Return
 
       Dim item = _EntriesItems.Item(Index)
+      ' Inline, this item hosts the oldest entry and stays in its menu: the last entry empties
+      ' the list, otherwise the item above it goes and the remaining items are renamed in order.
+      If item Is Me AndAlso Me.Count = 1 Then Me.Clear() : Return
+      If item Is Me Then item = _EntriesItems.Item(Index - 1)
       ' Which collection holds the item depends on the mode, so it is removed from both.
       Me.DropDownItems.Remove(item)
 
-      _EntriesItems.RemoveAt(Index)
+      _EntriesItems.Remove(item)
       _EntriesFiles.RemoveAt(Index)
 
       Me.MenuItems.Remove(item)
+      For i = 0 To _EntriesFiles.Count - 1
+        _EntriesItems.Item(i).FileName = _EntriesFiles.Item(i)
+      Next
 
     Catch ex As Exception
       If ErrMsg(ex) Then Stop
@@ -127,15 +134,15 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
         End If
       End If
 
-      While Me.Count > _EntriesMaxCount
+      While Me.Count >= _EntriesMaxCount
         RemoveAt(Me.Count - 1)
       End While
 
       Dim OMostRecentlyFilesItem As MostRecentlyFilesItem
-      ' The first entry in inline mode reuses this item itself; later entries are new items
-      ' inserted at StartIndex, so the newest is topmost.
+      ' The first entry in inline mode reuses this item itself, already set up by New; later
+      ' entries are new items inserted at StartIndex, so the newest is topmost.
       If Me.Count = 0 AndAlso Not Me.HasDropDownItems Then
-        Me.Initialize(Me, sFileName, AddressOf OnClick)
+        Me.FileName = sFileName
         OMostRecentlyFilesItem = Me
       Else
         OMostRecentlyFilesItem = New MostRecentlyFilesItem(Me, sFileName, AddressOf OnClick)
@@ -252,9 +259,9 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
         If value < Me.Count Then
 
 
-          For i = Me._StartIndex + Me.Count To Me._StartIndex + value
-            Me.MenuItems.RemoveAt(i)
-          Next
+          While Me.Count > value
+            RemoveAt(Me.Count - 1)
+          End While
         End If
 
         Me._EntriesMaxCount = value
@@ -365,6 +372,16 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
 
   End Sub
 
+
+  Protected Overrides Sub OnOwnerChanged(e As EventArgs)
+    MyBase.OnOwnerChanged(e)
+    ' Entries added before this item had a menu (Files set first) go above it, in order: the
+    ' owner is set just before the collection's Add appends this item.
+    If _HasDropDownItems OrElse Me.Owner Is Nothing Then Return
+    For Each entry In _EntriesItems
+      If entry IsNot Me AndAlso Not Me.MenuItems.Contains(entry) Then Me.MenuItems.Add(entry)
+    Next
+  End Sub
 
   Public Function Contains(item As String) As Boolean Implements ICollection(Of String).Contains
     Return _EntriesFiles.Contains(item)
