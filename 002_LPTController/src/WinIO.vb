@@ -137,7 +137,7 @@ Public Class WinIO
     End Function
 
     Private Function GetDelegate(Of delegateType)(ByVal procName As String) As delegateType
-        Return CType(GetDelegate(procName, GetType(delegateType)), delegateType)
+        Return CType(CObj(GetDelegate(procName, GetType(delegateType))), delegateType)
     End Function
 
     ''' <summary>
@@ -214,7 +214,7 @@ Public Class WinIO
         End Try
     End Sub
 
-    Public Function InpPhys(ByVal hAddress As System.IntPtr) As System.IntPtr
+    Public Function InpPhys(ByVal hAddress As System.IntPtr) As System.IntPtr Implements IPortIO.InpPhys
         Try
 
             Dim tmp_val As UInt32
