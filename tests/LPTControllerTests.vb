@@ -4,7 +4,7 @@ Imports Bit = LPTController.PortIO.BitRegister
 Public Class LPTControllerTests
     <Fact>
     Public Sub DataBoxesSetAndClearSingleBits()
-        Using f = Closing(Function() New Form1)
+        Using f = Answering(Function() New Form1)
             Assert.Equal("Driver: VirtualPort", f.lblDriver.Text)
             Tick(f.chkData(3))
             Assert.Equal(&H8, f.Port.PortData)
@@ -19,7 +19,7 @@ Public Class LPTControllerTests
 
     <Fact>
     Public Sub ChoosingAnotherAddressMovesReadsAndWrites()
-        Using f = Closing(Function() New Form1)
+        Using f = Answering(Function() New Form1)
             Tick(f.chkData(0))
             Tick(f.chkControl(1))
             f.cmbAddress.SelectedItem = "&H278"
@@ -38,7 +38,7 @@ Public Class LPTControllerTests
 
     <Fact>
     Public Sub StatusAndControlSitAboveTheBaseAndWritingDataClearsDirection()
-        Dim port = Closing(Function() New PortIO)
+        Dim port = Answering(Function() New PortIO)
         port.Out(New IntPtr(&H379), &H80)
         port.Out(New IntPtr(&H37A), &H24)
         Assert.True(port.StatusRegister(Bit.Bit7))
@@ -50,7 +50,7 @@ Public Class LPTControllerTests
 
     <Fact>
     Public Sub SecondDriverOfTheSameTypeChangesNothing()
-        Dim port = Closing(Function() New PortIO)
+        Dim port = Answering(Function() New PortIO)
         port.PortData = &H42
         port.SetContoler(New VirtualPort)
         Assert.Equal(&H42, port.PortData)

@@ -166,6 +166,7 @@ Public Class SerialPortEx
         End Try
     End Sub
     Private _PortNames As ReadOnlyCollection(Of String)
+    Private _MonoReceiver As System.Windows.Forms.Timer
     Public ReadOnly Property PortNames As ReadOnlyCollection(Of String)
         Get
             Return _PortNames
@@ -189,6 +190,13 @@ Public Class SerialPortEx
             l.Add("-")
             l.AddRange(SerialPort.GetPortNames)
             _PortNames = New ReadOnlyCollection(Of String)(l)
+
+            ' Mono never raises DataReceived: this timer, made on the window's thread, reads
+            ' waiting bytes there instead.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                _MonoReceiver = New System.Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+                AddHandler _MonoReceiver.Tick, Sub() If IsOpen AndAlso BytesToRead > 0 Then OnDataReceived(Me, Nothing)
+            End If
         Catch ex As Exception
             If _ErrMsg.ErrMsg(ex) Then Stop
         End Try
