@@ -197,12 +197,13 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
 
     Try
 
-      Dim item = CType(sender, MostRecentlyFilesItem)
+      ' The name is taken first: a handler that adds files renames the items.
+      Dim sFileName = CType(sender, MostRecentlyFilesItem).FileName
 
       ' The event is raised before Add moves the entry to the top; Add ignores a file that no
       ' longer exists, so it stays in place.
-      RaiseEvent ItemClick(Me, New LinkClickedEventArgs(item.FileName))
-      Me.Add(item.FileName)
+      RaiseEvent ItemClick(Me, New LinkClickedEventArgs(sFileName))
+      Me.Add(sFileName)
 
     Catch ex As Exception
       If ErrMsg(ex) Then Stop

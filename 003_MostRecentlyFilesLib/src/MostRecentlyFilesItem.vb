@@ -361,6 +361,8 @@ Public Class MostRecentlyFilesItem
         End Get
         Set(ByVal value As String)
             _FileName = value
+            ' The base text takes the derived caption, so that the item is sized to show it.
+            MyBase.Text = Me.Text
         End Set
     End Property
 End Class
