@@ -254,6 +254,13 @@ Public Class RS232ControllerTests
             f.mnuOutputHorizontalScrolling.PerformClick()
             Assert.Equal(ScrollBars.Both, f.txtInput.ScrollBars)
             Assert.Equal(ScrollBars.Vertical, f.txtOutput.ScrollBars)
+            f.Show()
+            f.mnuInputExit.PerformClick()
+        End Using
+        RS232Controller.My.MySettings.Default.Reload()
+        Using f As New frmMain
+            Assert.Equal(ScrollBars.Both, f.txtInput.ScrollBars)
+            Assert.True(f.mnuInputHorizontalScrolling.Checked)
         End Using
     End Sub
 End Class
