@@ -424,7 +424,7 @@ REM * -----------------------------------------------------------------")
         End Get
     End Property
 
-    Dim _PortsAddresses As List(Of UShort)
+    Dim _PortsAddresses As New List(Of UShort)
 
     Private Sub GetParallelPortAddress()
 
