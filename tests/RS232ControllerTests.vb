@@ -44,6 +44,11 @@ Public Class RS232ControllerTests
                 Dim sExpected = ">>41 54 " & vbCrLf & sReply
                 Assert.Equal(sExpected, SendAndWait(f, "AT", sExpected))
             Next
+            ' The device's bytes of &H80 and above show as their own values.
+            f.txtOutput.Clear()
+            port.Write(New Byte() {&H80, &HFF}, 0, 2)
+            WaitFor(Function() f.txtOutput.TextLength >= 6)
+            Assert.Equal("80 FF ", f.txtOutput.Text)
         End Using
     End Sub
 

@@ -51,8 +51,8 @@ Public Class SerialPortEx
 
             Dim data As String
 
-            ' ASCII
-            data = Encoding.GetString(buffer, 0, readByte)
+            ' ASCII; in hex mode Latin-1, which keeps each byte's value, e.g. &H80 stays "80"
+            data = If(HexOutput, System.Text.Encoding.GetEncoding(28591), Encoding).GetString(buffer, 0, readByte)
 
             OnDataReaded(data, False)
         Catch ex As Exception
