@@ -154,8 +154,8 @@ End Module
 
         Private Class InpOut32
             Private Const DllFile As String = "InpOut32.dll"
-            Public Declare Auto Function Inp32 Lib "InpOut32.dll" (ByVal PortAddress As Short) As Short
-            Public Declare Auto Sub Out32 Lib "InpOut32.dll" (ByVal PortAddress As Short, ByVal Data As Short)
+            Public Declare Auto Function Inp32 Lib "InpOut32.dll" (ByVal PortAddress As UShort) As Short
+            Public Declare Auto Sub Out32 Lib "InpOut32.dll" (ByVal PortAddress As UShort, ByVal Data As Short)
             Public Declare Auto Function IsInpOutDriverOpen Lib "InpOut32.dll" () As UInteger
             Public Declare Auto Function IsXP64Bit Lib "InpOut32.dll" () As UInteger
 
@@ -174,8 +174,8 @@ End Module
 
         Private Class InpOut64
             Private Const DllFile As String = "InpOutx64.dll"
-            Public Declare Auto Function Inp32 Lib "InpOutx64.dll" (ByVal PortAddress As Short) As Short
-            Public Declare Auto Sub Out32 Lib "InpOutx64.dll" (ByVal PortAddress As Short, ByVal Data As Short)
+            Public Declare Auto Function Inp32 Lib "InpOutx64.dll" (ByVal PortAddress As UShort) As Short
+            Public Declare Auto Sub Out32 Lib "InpOutx64.dll" (ByVal PortAddress As UShort, ByVal Data As Short)
             Public Declare Auto Function IsInpOutDriverOpen Lib "InpOutx64.dll" () As UInteger
             Public Declare Auto Function IsXP64Bit Lib "InpOutx64.dll" () As UInteger
 
@@ -206,11 +206,11 @@ End Module
         Public Function Inp(hAddress As IntPtr) As Byte Implements IPortIO.Inp
             Try
                 If Is64() Then
-                    ' CShort throws for addresses above 32767, and CByte throws for results
+                    ' CUShort throws for addresses above 65535, and CByte throws for results
                     ' outside 0 to 255. Either exception is logged, and 0 is returned.
-                    Return CByte(InpOut64.Inp32(CShort(hAddress.ToInt32)))
+                    Return CByte(InpOut64.Inp32(CUShort(hAddress.ToInt32)))
                 End If
-                Return CByte(InpOut32.Inp32(CShort(hAddress.ToInt32)))
+                Return CByte(InpOut32.Inp32(CUShort(hAddress.ToInt32)))
             Catch ex As Exception
                 ErrMsg(ex)
                 Return 0
@@ -220,12 +220,14 @@ End Module
         Public Function InpPhys(hAddress As IntPtr) As IntPtr Implements IPortIO.InpPhys
             Try
                 Dim d As UInteger
+                Dim bRead As Boolean
                 If Is64() Then
-                    Call InpOut64.GetPhysLong(hAddress, d)
+                    bRead = InpOut64.GetPhysLong(hAddress, d)
                 Else
-                    Call InpOut32.GetPhysLong(hAddress, d)
+                    bRead = InpOut32.GetPhysLong(hAddress, d)
                 End If
-                ' d starts at 0, and the Boolean result of GetPhysLong is not checked.
+                ' A failed read raises GotError and returns 0.
+                If Not bRead Then RaiseEvent GotError(Me, Nothing)
                 Return New IntPtr(CLng(d))
             Catch ex As Exception
                 ErrMsg(ex)
@@ -236,11 +238,11 @@ End Module
         Public Sub Out(hAddress As IntPtr, Value As Byte) Implements IPortIO.Out
             Try
                 If Is64() Then
-                    ' The byte is widened to Short for Out32. An address that does not fit CShort
+                    ' The byte is widened to Short for Out32. An address that does not fit CUShort
                     ' is logged, and nothing is written.
-                    InpOut64.Out32(CShort(hAddress.ToInt32), Value)
+                    InpOut64.Out32(CUShort(hAddress.ToInt32), Value)
                 Else
-                    InpOut32.Out32(CShort(hAddress.ToInt32), Value)
+                    InpOut32.Out32(CUShort(hAddress.ToInt32), Value)
                 End If
             Catch ex As Exception
                 ErrMsg(ex)
