@@ -192,7 +192,7 @@ Public Class WinIO
                     ' The script is started elevated but not waited for.
                     Me.RunAsAdmin(Application.StartupPath & "\TestModeOn.cmd")
                 End If
-                Dim bInstall As Boolean = InstallWinIoDriver(Application.StartupPath & "\WinIo64.dll", True)
+                Dim bInstall As Boolean = InstallWinIoDriver(Application.StartupPath & If(IntPtr.Size = 8, "\WinIo64.sys", "\WinIo32.sys"), True)
                 If bInstall = True Then
 
                     ' Initialization is retried once after the driver is installed.
