@@ -75,6 +75,8 @@ Public Class MostRecentlyFilesTests
         Dim restored = InlineMenu(sFiles)
         Assert.Equal(sFiles, restored.Files)
         Assert.Equal("Send ; (sep) ; &1 a ; &2 b ; &3 c ; (sep) ; Exit", Menu(restored))
+        restored.Item(1) = NewFile("d")
+        Assert.Equal("Send ; (sep) ; &1 a ; &2 d ; &3 c ; (sep) ; Exit", Menu(restored))
         ' Sized for its caption, not for "Recent File".
         Assert.True(restored.GetPreferredSize(Drawing.Size.Empty).Width > New MostRecentlyFiles().GetPreferredSize(Drawing.Size.Empty).Width)
     End Sub

@@ -405,11 +405,12 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
   Private Sub IListOfStringInsert(index As Integer, item As String) Implements IList(Of String).Insert
     Try
 
-      ' Positional insert is unsupported; the exception is logged and not passed to the caller.
+      ' Positional insert is unsupported; the exception is logged and passed to the caller.
       Throw New NotSupportedException()
 
     Catch ex As Exception
       If ErrMsg(ex) Then Stop
+      Throw
     End Try 'TryEnd
   End Sub
 
@@ -419,6 +420,7 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
     End Get
     Set(value As String)
       _EntriesFiles.Item(index) = value
+      _EntriesItems.Item(index).FileName = value
     End Set
   End Property
 
