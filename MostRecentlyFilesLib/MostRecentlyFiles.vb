@@ -255,7 +255,6 @@ Public Class MostRecentlyFiles : Inherits MostRecentlyFilesItem : Implements ILi
         ' Clamped to 4..16; 2 becomes 4 and 20 becomes 16.
         If value < 4 Then value = 4
         If value > 16 Then value = 16
-        If value < 4 Then value = 4
 
         If value < Me.Count Then
 

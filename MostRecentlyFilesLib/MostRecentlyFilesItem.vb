@@ -147,10 +147,9 @@ Public Class MostRecentlyFilesItem
     ''' </remarks>
     Public Function ShortenPathname(ByVal sPathName As String) As String
         Dim sRoot As String
-        Dim sop As String()
+        Dim sParts As String()
         Dim MaxPartIndex As Integer
-        Dim sShortenPathname As String
-        Dim iMax, iMaxIndex, iNewLength, i, j, k, l As Integer            'loops
+        Dim iMax, iMaxIndex, iNewLength, i, j, k As Integer            'loops
         '
         Try
             If String.IsNullOrEmpty(sPathName) Then Return ""
@@ -163,17 +162,17 @@ Public Class MostRecentlyFilesItem
             If sRoot.Length > 3 Then sRoot &= Path.DirectorySeparatorChar   'subdirectory root, example \\network\d$\level1\level2
             ' Splitting on both separator kinds lets forward slashes work too, but the rebuilt
             ' path below always uses backslashes.
-            sop = sPathName.Substring(sRoot.Length).Split(New Char() {Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar})
-            MaxPartIndex = sop.GetLength(0) - 1      'the part-to-truncate index to truncate
+            sParts = sPathName.Substring(sRoot.Length).Split(New Char() {Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar})
+            MaxPartIndex = sParts.GetLength(0) - 1    'the part-to-truncate index to truncate
             '
-            If sop.GetLength(0) = 1 Then                                'if sPathName = "myfile.txt"
+            If sParts.GetLength(0) = 1 Then                              'if sPathName = "myfile.txt"
                 ' A file name of 5 characters or fewer is returned whole, even if the path is
                 ' over the limit.
-                If sop(0).Length <= 5 Then Return sPathName             'there is not enough text to shorten
+                If sParts(0).Length <= 5 Then Return sPathName           'there is not enough text to shorten
                 ' Here the limit cannot hold both the root and a useful stub, so the result
                 ' may be longer than MaxShortenPathLength.
                 If sRoot.Length + 6 >= MaxShortenPathLength Then        'serious problem at this point
-                    Return sRoot & sop(0).Substring(0, 3) & "..."
+                    Return sRoot & sParts(0).Substring(0, 3) & "..."
                 Else
                     ' The result is exactly the limit: with 30, the first 27 characters plus
                     ' "..." make 30.
@@ -183,12 +182,12 @@ Public Class MostRecentlyFilesItem
             '
             ' Get largest part
             '
-            If sRoot.Length + 4 + sop(MaxPartIndex).Length > MaxShortenPathLength Then   'if shorten by moving subdirectories to ellipse is not enough
+            If sRoot.Length + 4 + sParts(MaxPartIndex).Length > MaxShortenPathLength Then   'if shorten by moving subdirectories to ellipse is not enough
                 sRoot &= "...\"                                         'Truncate from the end of the final section (shorten the file name part)
-                iMax = sop(MaxPartIndex).Length
+                iMax = sParts(MaxPartIndex).Length
                 ' A short file name is kept whole after the ellipsis, even when this goes over
                 ' the limit.
-                If iMax < 6 Then Return sRoot & sop(MaxPartIndex)
+                If iMax < 6 Then Return sRoot & sParts(MaxPartIndex)
                 If sRoot.Length + 6 >= MaxShortenPathLength Then    'serious problem at this point
                     iMax = 3
                 Else
@@ -196,13 +195,13 @@ Public Class MostRecentlyFilesItem
                     ' 3 = 20 name characters, then "...".
                     iMax = MaxShortenPathLength - sRoot.Length - 3
                 End If
-                Return sRoot & sop(MaxPartIndex).Substring(0, iMax) & "..."
+                Return sRoot & sParts(MaxPartIndex).Substring(0, iMax) & "..."
             End If
             '
-            If sop.GetLength(0) = 2 Then    '3 characters can well spare 0-2 characters
+            If sParts.GetLength(0) = 2 Then  '3 characters can well spare 0-2 characters
                 ' With one folder and a file name, the folder is the only part that can be
                 ' replaced.
-                Return sRoot & "...\" & sop(1)    'No need for i = 1 To sop.GetLength(0) - 1 code
+                Return sRoot & "...\" & sParts(1)  'No need for i = 1 To sParts.GetLength(0) - 1 code
             End If
             '
             ' Largest section may not be first section
@@ -212,9 +211,9 @@ Public Class MostRecentlyFilesItem
             ' The file name is never replaced; ties keep the earlier folder because the
             ' comparison is strict.
             For i = 0 To MaxPartIndex - 1                    'Potentially look in every PATH section EXCEPT the final filename (and extension)
-                If sop(i).Length > iMax Then
+                If sParts(i).Length > iMax Then
                     iMaxIndex = i
-                    iMax = sop(i).Length
+                    iMax = sParts(i).Length
                 End If
             Next
             ' Replacing the longest folder with "..." saves its length less 3.
@@ -229,12 +228,12 @@ Public Class MostRecentlyFilesItem
                 If iMaxIndex > 0 Then
                     iMaxIndex -= 1
                     ' Each absorbed folder is counted as saving its length less one.
-                    iNewLength -= (sop(iMaxIndex).Length - 1)
+                    iNewLength -= (sParts(iMaxIndex).Length - 1)
                 End If
                 If iNewLength <= MaxShortenPathLength Then Exit Do
                 '
                 If j < MaxPartIndex Then
-                    iNewLength -= (sop(j).Length - 1)
+                    iNewLength -= (sParts(j).Length - 1)
                     j += 1
                 End If
                 ' Once no folders remain on either side, the loop stops even if the estimate
@@ -245,13 +244,13 @@ Public Class MostRecentlyFilesItem
             ' Build shortened PATH
             '
             For i = 0 To iMaxIndex - 1
-                sRoot &= sop(i) & "\"
+                sRoot &= sParts(i) & "\"
             Next
             sRoot &= "...\"                                             'add current
             For k = j To MaxPartIndex - 1
-                sRoot &= sop(k) & "\"
+                sRoot &= sParts(k) & "\"
             Next
-            Return sRoot & sop(MaxPartIndex)
+            Return sRoot & sParts(MaxPartIndex)
             '
         Catch ex As Exception
             If ErrMsg(ex) Then Stop

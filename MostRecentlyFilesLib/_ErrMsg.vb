@@ -37,9 +37,9 @@ Friend Module _ErrMsg
 Dim RunningPath As String
 
       Dim fileNameBuilder = New StringBuilder(1024)
-      Dim length = GetModuleFileName(IntPtr.Zero,
-                                      fileNameBuilder,
-                                      fileNameBuilder.Capacity)
+      GetModuleFileName(IntPtr.Zero,
+                        fileNameBuilder,
+                        fileNameBuilder.Capacity)
       RunningPath = Application.ExecutablePath
 
       ' Under Option Compare Text this comparison ignores case.
