@@ -24,7 +24,7 @@ REM * -----------------------------------------------------------------")
     Private WithEvents _PortIO As IPortIO
     Private _DriverName As String
 
-    Public Sub SetContoler(ByVal v As IPortIO)
+    Public Sub SetController(ByVal v As IPortIO)
 
         ' Control input
         If v Is Nothing Then
@@ -154,10 +154,8 @@ REM * -----------------------------------------------------------------")
             Dim DllFilePath As String = Application.StartupPath & "\" & If(Not IntPtr.Size = 8, s32File, s64File) '32/64 bits
             ' A driver counts as installed only when both its .dll and .sys files exist. A 64-bit
             ' process checks the s64File name.
-            Return CInt( _
-                System.IO.File.Exists(DllFilePath & ".dll") AndAlso _
-                System.IO.File.Exists(DllFilePath & ".sys") _
-            )
+            Return System.IO.File.Exists(DllFilePath & ".dll") AndAlso _
+                System.IO.File.Exists(DllFilePath & ".sys")
         Catch ex As Exception
             _ErrMsg.ErrMsg(ex)
         End Try
@@ -171,18 +169,18 @@ REM * -----------------------------------------------------------------")
             ' Win ME/98/..
             If MHelper.IsWin9x Then
                 ' Win9x uses DirectIO and needs no driver files.
-                SetContoler(New DirectIO)
+                SetController(New DirectIO)
                 Return
             End If
 
             ' inpout takes priority whenever both of its files are present.
             If IsExists("inpout32", "inpoutx64") Then
-                SetContoler(New InpOut)
+                SetController(New InpOut)
             ElseIf IsExists("WinRing0", "WinRing0x64") AndAlso _
                 (Not IsExists("WinIo32", "WinIo64") OrElse Me.IsTestSigning) Then
-                SetContoler(New OpenLibSys.WinRing0)
+                SetController(New OpenLibSys.WinRing0)
             ElseIf IsExists("WinIo32", "WinIo64") Then
-                ' These branches skip SetContoler, so no address scan runs and PortAddress keeps
+                ' These branches skip SetController, so no address scan runs and PortAddress keeps
                 ' its &H378 default.
                 _DriverName = "WinIO"
                 _PortIO = New WinIO
@@ -437,13 +435,13 @@ REM * -----------------------------------------------------------------")
                 ' Reads up to ten consecutive 16-bit words starting at &H408. For example, pp = 3
                 ' reads &H40E. The list stops at the first zero or out-of-range entry, so a gap
                 ' hides any later ports.
-                Dim PortAddress As Integer = _PortIO.InpPhys(New IntPtr(&H408 + 2 * pp)).ToInt32
+                Dim Address As Integer = _PortIO.InpPhys(New IntPtr(&H408 + 2 * pp)).ToInt32
 
-                If PortAddress <= 0 OrElse PortAddress >= &HFFF Then
+                If Address <= 0 OrElse Address >= &HFFF Then
                     Exit For
                 End If
 
-                _PortsAddresses.Add(CUShort(PortAddress))
+                _PortsAddresses.Add(CUShort(Address))
             Next
         Catch ex As Exception
             _ErrMsg.ErrMsg(ex)
@@ -454,7 +452,7 @@ REM * -----------------------------------------------------------------")
 
 #Region " Port Address "
     ' Access the address of the Parallel Port
-    Dim _PortAddress As UShort = &H378
+    Dim _PortAddress As UShort = CommonAddress.H378
 
     Public Property PortAddress As UShort
         Get

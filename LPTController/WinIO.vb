@@ -222,9 +222,7 @@ Public Class WinIO
             ' IntPtr. On failure it returns IntPtr.Zero, which cannot be told apart from a
             ' stored value of 0.
             If GetPhysLong(hAddress, tmp_val) = True Then
-                Dim tmp_Int As New IntPtr
-                tmp_Int = New IntPtr(tmp_val)
-                Return tmp_Int
+                Return New IntPtr(tmp_val)
             Else
                 RaiseEvent GotError(Me, Nothing)
                 Return IntPtr.Zero

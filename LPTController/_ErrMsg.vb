@@ -48,13 +48,13 @@ Module _ErrMsg
         Try
             ' Static, so the list of logged messages lasts for the whole process and grows by one
             ' entry for each distinct message.
-            Static Dictionary As List(Of String) = New List(Of String)
+            Static lstErrors As List(Of String) = New List(Of String)
             LogFileName = Trim(LogFileName)
             ' Duplicate messages are dropped, except when the text starts with "<" and LogOnce is
             ' True. Those are written every time.
             If Not (Left(sMsg, 1) = "<" And LogOnce) Then
-                If Dictionary.Contains(sMsg) Then Exit Sub
-                Dictionary.Add(sMsg)
+                If lstErrors.Contains(sMsg) Then Exit Sub
+                lstErrors.Add(sMsg)
             End If
 
             Dim i As Integer
@@ -116,8 +116,7 @@ Module _ErrMsg
     ''' </summary>
     Public Function ErrMsg(ex As Exception) As Boolean
         If ex Is Nothing Then Return False
-        Dim sMsg As String = ex.Message & vbCrLf & ex.StackTrace & vbCrLf
-        ErrMsg(sMsg)
+        ErrMsg(ex.Message & vbCrLf & ex.StackTrace & vbCrLf)
         Return DebugInVisualStudio()
     End Function
 
@@ -228,7 +227,7 @@ End Module
                 End If
                 ' A failed read raises GotError and returns 0.
                 If Not bRead Then RaiseEvent GotError(Me, Nothing)
-                Return New IntPtr(CLng(d))
+                Return New IntPtr(d)
             Catch ex As Exception
                 ErrMsg(ex)
             End Try

@@ -55,7 +55,7 @@ Public Class LPTControllerTests
     Public Sub SecondDriverOfTheSameTypeChangesNothing()
         Dim port = Answering(Function() New PortIO)
         port.PortData = &H42
-        port.SetContoler(New VirtualPort)
+        port.SetController(New VirtualPort)
         Assert.Equal(&H42, port.PortData)
         Assert.Equal("VirtualPort", port.DriverName)
     End Sub
