@@ -45,14 +45,14 @@ Public Class SerialPortEx
             ' The buffer is sized from BytesToRead at this moment; bytes arriving after that
             ' stay queued for a later read.
             Dim buffer() As Byte = New Byte(BytesToRead - 1) {}
-            Dim readByte As Integer = Read(buffer, 0, buffer.Length)
+            Dim bytesRead As Integer = Read(buffer, 0, buffer.Length)
 
-            If readByte = 0 Then Exit Sub
+            If bytesRead = 0 Then Exit Sub
 
             Dim data As String
 
             ' ASCII; in hex mode Latin-1, which keeps each byte's value, e.g. &H80 stays "80"
-            data = If(HexOutput, System.Text.Encoding.GetEncoding(28591), Encoding).GetString(buffer, 0, readByte)
+            data = If(HexOutput, System.Text.Encoding.GetEncoding(28591), Encoding).GetString(buffer, 0, bytesRead)
 
             OnDataReaded(data, False)
         Catch ex As Exception
